@@ -160,8 +160,9 @@ Public Class Form1
                 ' reported as a DC error.
                 Dim ue = result.GetDirectoryEntry()
                 With ue
-                    ' Writing 0 to lockoutTime clears the lockout.
-                    .Properties("LockOutTime").Value = 0
+                    ' Writing 0 to lockoutTime clears the lockout. It is written as a string, as
+                    ' Mono's CommitChanges casts each changed value to String.
+                    .Properties("LockOutTime").Value = "0"
                 End With
                 ue.CommitChanges()
                 returnValue = "Account was unlocked"
