@@ -33,42 +33,45 @@ Public Class Form1
         lstUsers.Items.Clear()
         Dim dsearchpath As String
         Try
-            Dim de = New DirectoryEntry("LDAP://" & domainLDAP)
-            Dim dsearch As New DirectorySearcher(de)
-            dsearch.Filter = "(&(objectClass=User)(lockoutTime>=1))"
-            dsearch.CacheResults = False
-            Dim sresult As SearchResultCollection
-            sresult = dsearch.FindAll()
+            Using de = New DirectoryEntry("LDAP://" & domainLDAP), dsearch As New DirectorySearcher(de)
+                dsearch.Filter = "(&(objectClass=User)(lockoutTime>=1))"
+                dsearch.CacheResults = False
+                Using sresult As SearchResultCollection = dsearch.FindAll()
 
-            Dim sr As Integer = 0
-            Dim lockout As DateTime
-            Dim litRow As Long
-            For Each s As Object In sresult
+                    Dim sr As Integer = 0
+                    Dim lockout As DateTime
+                    Dim litRow As Long
+                    For Each s As Object In sresult
 
-                If sr < maxUser Then
-                    'does the user limit
-                    LockedUsers(sr) = s.Properties("sAMAccountName")(0)
+                        If sr < maxUser Then
+                            'does the user limit
+                            LockedUsers(sr) = s.Properties("sAMAccountName")(0)
 
-                    litRow = s.Properties("lockouttime")(0)
-                    ' lockoutTime is a Windows file time (100-ns ticks since 1601 UTC), and
-                    ' FromFileTime shows it in local time.
-                    lockout = DateTime.FromFileTime(litRow)
-                    lstUsers.Items.Add(LockedUsers(sr) & "   -   " & lockout)
-                    Debug.Print("Number " & sr & " Users")
-                End If
+                            litRow = s.Properties("lockouttime")(0)
+                            ' lockoutTime is a Windows file time (100-ns ticks since 1601 UTC), and
+                            ' FromFileTime shows it in local time.
+                            lockout = DateTime.FromFileTime(litRow)
+                            lstUsers.Items.Add(LockedUsers(sr) & "   -   " & lockout)
+                            Debug.Print("Number " & sr & " Users")
+                        End If
 
-                ' This is true once sr reaches maxUser, and those accounts are not shown.
-                If (sr + 1 > maxUser) Then
-                    'Will be removing the extra users
-                    Debug.Print("Number " & sr & " User was deleted")
-                    lblStatus.Text = "To many locked users's. Purchase the PRO version"
-                    LockedUsers(sr) = Nothing
-                End If
-                sr = 1 + sr
+                        ' This is true once sr reaches maxUser: that account and those after it
+                        ' are not shown, and the read stops, as in getDC.
+                        If (sr + 1 > maxUser) Then
+                            'Will be removing the extra users
+                            Debug.Print("Number " & sr & " User was deleted")
+                            lblStatus.Text = "To many locked users's. Purchase the PRO version"
+                            LockedUsers(sr) = Nothing
+                            Exit For
+                        End If
+                        sr = 1 + sr
 
-            Next
+                    Next
+                End Using
+            End Using
         Catch ex As Exception
             dsearchpath = ex.ToString
+            lblStatus.Text = "Error searching the domain"
         End Try
 
         Return Nothing
@@ -149,23 +152,24 @@ Public Class Form1
             If DC <> Nothing Then
                 ' getLockedUsers binds domainLDAP without a server, so it must form a valid path
                 ' both ways.
-                Dim de = New DirectoryEntry("LDAP://" & DC & ":389/" & domainLDAP)
-                Dim searcher As New DirectorySearcher(de)
-                ' Backslash is escaped first so the escapes added after it are not doubled.
-                searcher.Filter = "(SAMAccountName=" & username.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29") & ")"
-                searcher.CacheResults = False
-                Dim result As SearchResult = searcher.FindOne()
+                Using de = New DirectoryEntry("LDAP://" & DC & ":389/" & domainLDAP), searcher As New DirectorySearcher(de)
+                    ' Backslash is escaped first so the escapes added after it are not doubled.
+                    searcher.Filter = "(SAMAccountName=" & username.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29") & ")"
+                    searcher.CacheResults = False
+                    Dim result As SearchResult = searcher.FindOne()
 
-                ' FindOne gives Nothing when no account matches. The failure is caught below and
-                ' reported as a DC error.
-                Dim ue = result.GetDirectoryEntry()
-                With ue
-                    ' Writing 0 to lockoutTime clears the lockout. It is written as a string, as
-                    ' Mono's CommitChanges casts each changed value to String.
-                    .Properties("LockOutTime").Value = "0"
-                End With
-                ue.CommitChanges()
-                returnValue = "Account was unlocked"
+                    ' FindOne gives Nothing when no account matches. The failure is caught below and
+                    ' reported as a DC error.
+                    Using ue = result.GetDirectoryEntry()
+                        With ue
+                            ' Writing 0 to lockoutTime clears the lockout. It is written as a string, as
+                            ' Mono's CommitChanges casts each changed value to String.
+                            .Properties("LockOutTime").Value = "0"
+                        End With
+                        ue.CommitChanges()
+                    End Using
+                    returnValue = "Account was unlocked"
+                End Using
             End If
         Catch ex As Exception
             Debug.Print(ex.ToString())

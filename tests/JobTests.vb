@@ -26,6 +26,11 @@ Public Class JobTests
         Return Ldap("ldapsearch", "-LLL -b DC=corp,DC=example,DC=com (sAMAccountName=" & name & ") lockoutTime").Split(vbLf(0)).Single(Function(l) l.StartsWith("lockoutTime: ")).Substring(13)
     End Function
 
+    ' Open connections from this machine to the stand-in controller (remote port 389 is 0185).
+    Private Shared Function Connections() As Integer
+        Return IO.File.ReadAllLines("/proc/net/tcp").Select(Function(l) l.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)).Count(Function(c) c(2).EndsWith(":0185") AndAlso c(3) = "01")
+    End Function
+
     ' Writes dc.ini (one controller a line) beside the shipped domain.ini and opens Form1 there.
     Private Shared Function Open(ByVal ParamArray controllers() As String) As Form1
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
@@ -55,7 +60,22 @@ Public Class JobTests
         MakeUsers(New Dictionary(Of String, Long) From {{"alice", Locked}, {"bob", Locked + 36000000000}, {"carol", 0}})
         Using f = Open()
             Assert.Equal({"alice   -   " & DateTime.FromFileTime(Locked), "bob   -   " & DateTime.FromFileTime(Locked + 36000000000)}, f.lstUsers.Items.Cast(Of String)().OrderBy(Function(s) s))
+            ' A refresh leaves no connection open.
+            Dim before = Connections()
+            f.getLockedUsers()
+            Assert.Equal(before, Connections())
         End Using
+        ' A domain path that no controller serves is reported.
+        Dim shipped = IO.File.ReadAllLines("domain.ini")
+        IO.File.WriteAllLines("domain.ini", {"CORP", "DC=wrong,DC=example,DC=com"})
+        Try
+            Using f = Open()
+                Assert.Empty(f.lstUsers.Items)
+                Assert.Equal("Error searching the domain", f.lblStatus.Text)
+            End Using
+        Finally
+            IO.File.WriteAllLines("domain.ini", shipped)
+        End Try
     End Sub
 
     <Fact> Sub ListsAtMostFiveLockedAccounts()
@@ -64,11 +84,13 @@ Public Class JobTests
             Assert.Equal(5, f.lstUsers.Items.Count)
             Assert.Equal("", f.lblStatus.Text)
         End Using
-        MakeUsers(Enumerable.Range(1, 6).ToDictionary(Function(i) "user" & i, Function(i) Locked))
-        Using f = Open()
-            Assert.Equal(5, f.lstUsers.Items.Count)
-            Assert.Equal("To many locked users's. Purchase the PRO version", f.lblStatus.Text)
-        End Using
+        For Each count In {6, 7}
+            MakeUsers(Enumerable.Range(1, count).ToDictionary(Function(i) "user" & i, Function(i) Locked))
+            Using f = Open()
+                Assert.Equal(5, f.lstUsers.Items.Count)
+                Assert.Equal("To many locked users's. Purchase the PRO version", f.lblStatus.Text)
+            End Using
+        Next
     End Sub
 
     <Fact> Sub KeepsAtMostThreeControllers()
