@@ -40,17 +40,17 @@ Public Class Form1
 
                     Dim sr As Integer = 0
                     Dim lockout As DateTime
-                    Dim litRow As Long
+                    Dim lockoutFileTime As Long
                     For Each s As Object In sresult
 
                         If sr < maxUser Then
                             'does the user limit
                             LockedUsers(sr) = s.Properties("sAMAccountName")(0)
 
-                            litRow = s.Properties("lockouttime")(0)
+                            lockoutFileTime = s.Properties("lockouttime")(0)
                             ' lockoutTime is a Windows file time (100-ns ticks since 1601 UTC), and
                             ' FromFileTime shows it in local time.
-                            lockout = DateTime.FromFileTime(litRow)
+                            lockout = DateTime.FromFileTime(lockoutFileTime)
                             lstUsers.Items.Add(LockedUsers(sr) & "   -   " & lockout)
                             Debug.Print("Number " & sr & " Users")
                         End If
