@@ -31,7 +31,6 @@ Public Class Form1
 
     Function getLockedUsers()
         lstUsers.Items.Clear()
-        Dim dsearchpath As String
         Try
             Using de = New DirectoryEntry("LDAP://" & domainLDAP), dsearch As New DirectorySearcher(de)
                 dsearch.Filter = "(&(objectClass=User)(lockoutTime>=1))"
@@ -70,7 +69,6 @@ Public Class Form1
                 End Using
             End Using
         Catch ex As Exception
-            dsearchpath = ex.ToString
             lblStatus.Text = "Error searching the domain"
         End Try
 
