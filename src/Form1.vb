@@ -114,20 +114,20 @@ Public Class Form1
         End While
         text.Close()
     End Sub
-    Function ListAllUSers()
+    Function ListUserGroups()
         'this is used to list the groups of the selected user.
         'At this time I do not use it.
         Dim TheDomain As String = domain
         Dim TheUser As String = lstUsers.SelectedItem
         Dim UsersGroups As String = Nothing
         Dim objGroups As Object
-        Dim objFuser As Object
+        Dim objUser As Object
 
-        objFuser = GetObject("WinNT://" & TheDomain & "/" & TheUser)
-        For Each objGroups In objFuser.Groups
+        objUser = GetObject("WinNT://" & TheDomain & "/" & TheUser)
+        For Each objGroups In objUser.Groups
             UsersGroups = UsersGroups & objGroups.Name & vbCrLf
         Next
-        objFuser = Nothing
+        objUser = Nothing
         objGroups = Nothing
         Return UsersGroups
 
